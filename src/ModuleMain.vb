@@ -810,8 +810,8 @@ Friend Module ModuleMain
 		' Created first so later forms can use Encryption.
 		objEncryption = New ClassEncryption(cnstEncryptionKey)
 
-		' CodeBase gives the path of the executable; the AppPath setter adds the separator.
-		AppPath = Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+		' CodeBase is the executable's file URI; the AppPath setter adds the separator.
+		AppPath = Path.GetDirectoryName(New Uri(Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase).LocalPath)
 
 		'Load database
 		frmStartUp.StartUpText = "Datenbank ..."

@@ -1,0 +1,92 @@
+Imports System.Reflection
+
+''' <summary>
+''' Answers the program's message boxes and acts on its modal screens while they are open: a
+''' timer on the test's UI thread looks at the open forms, the way a user would.
+''' </summary>
+Friend Module Ui
+
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly queAnswers As New Queue(Of DialogResult)
+    Private ReadOnly lstHandlers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private ReadOnly lstDone As New List(Of Form)
+    Private WithEvents tmrPoll As Timer
+
+    Public Sub Reset()
+        Messages.Clear()
+        queAnswers.Clear()
+        lstHandlers.Clear()
+        lstDone.Clear()
+        If tmrPoll Is Nothing Then
+            tmrPoll = New Timer With {.Interval = 50}
+            tmrPoll.Start()
+        End If
+    End Sub
+
+    ''' <summary>The buttons pressed on the next message boxes, in order; OK or Yes after that.</summary>
+    Public Sub Answer(ByVal ParamArray Results() As DialogResult)
+        For Each objResult As DialogResult In Results
+            queAnswers.Enqueue(objResult)
+        Next
+    End Sub
+
+    ''' <summary>Runs the action once, on the next screen of that type that is shown.</summary>
+    Public Sub OnForm(Of T As Form)(ByVal Action As Action(Of T))
+        lstHandlers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) Action(CType(f, T))))
+    End Sub
+
+    Public ReadOnly Property Pending() As Integer
+        Get
+            Return lstHandlers.Count
+        End Get
+    End Property
+
+    Private Sub tmrPoll_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrPoll.Tick
+        Dim arrForms As New List(Of Form)
+        For Each frmOpen As Form In Application.OpenForms
+            arrForms.Add(frmOpen)
+        Next
+        For Each frmOpen As Form In arrForms
+            If Not frmOpen.Visible OrElse lstDone.Contains(frmOpen) Then Continue For
+            If frmOpen.GetType.Name = "MessageBoxForm" Then
+                lstDone.Add(frmOpen)
+                Messages.Add(MessageText(frmOpen))
+                Press(frmOpen, If(queAnswers.Count > 0, queAnswers.Dequeue(), DialogResult.None))
+                Return
+            End If
+            For Each objHandler In lstHandlers
+                If objHandler.Key Is frmOpen.GetType Then
+                    lstDone.Add(frmOpen)
+                    lstHandlers.Remove(objHandler)
+                    ' Run after this tick: the timer does not tick again while a tick runs.
+                    frmOpen.BeginInvoke(objHandler.Value, frmOpen)
+                    Return
+                End If
+            Next
+        Next
+    End Sub
+
+    Private Function MessageText(ByVal frmBox As Form) As String
+        For Each objField As FieldInfo In frmBox.GetType.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
+            If objField.FieldType Is GetType(String) AndAlso objField.Name.Contains("text") Then
+                Return CStr(objField.GetValue(frmBox))
+            End If
+        Next
+        Return frmBox.Text
+    End Function
+
+    Private Sub Press(ByVal frmBox As Form, ByVal Result As DialogResult)
+        Dim objFallback As Button = Nothing
+        For Each ctlButton As Control In frmBox.Controls
+            If TypeOf ctlButton Is Button Then
+                If objFallback Is Nothing Then objFallback = CType(ctlButton, Button)
+                If CType(ctlButton, Button).DialogResult = Result Then
+                    CType(ctlButton, Button).PerformClick()
+                    Return
+                End If
+            End If
+        Next
+        objFallback.PerformClick()
+    End Sub
+
+End Module
