@@ -7,23 +7,27 @@ Imports System.Reflection
 Friend Module Ui
 
     Public ReadOnly Messages As New List(Of String)
+    Public ReadOnly Failures As New List(Of Exception)
     Private ReadOnly queAnswers As New Queue(Of DialogResult)
     Private ReadOnly lstHandlers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private ReadOnly lstDone As New List(Of Form)
+    Private dtmDeadline As Date
     Private WithEvents tmrPoll As Timer
 
     Public Sub Reset()
         Messages.Clear()
+        Failures.Clear()
         queAnswers.Clear()
         lstHandlers.Clear()
         lstDone.Clear()
+        dtmDeadline = Now.AddSeconds(90)
         If tmrPoll Is Nothing Then
             tmrPoll = New Timer With {.Interval = 50}
             tmrPoll.Start()
         End If
     End Sub
 
-    ''' <summary>The buttons pressed on the next message boxes, in order; OK or Yes after that.</summary>
+    ''' <summary>The buttons pressed on the next message boxes, in order; the first button after that.</summary>
     Public Sub Answer(ByVal ParamArray Results() As DialogResult)
         For Each objResult As DialogResult In Results
             queAnswers.Enqueue(objResult)
@@ -35,13 +39,18 @@ Friend Module Ui
         lstHandlers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) Action(CType(f, T))))
     End Sub
 
-    Public ReadOnly Property Pending() As Integer
-        Get
-            Return lstHandlers.Count
-        End Get
-    End Property
+    ''' <summary>Fails the test with the first error raised on a screen.</summary>
+    Public Sub Check()
+        If Failures.Count > 0 Then Throw New Exception("Failure on a screen", Failures(0))
+    End Sub
 
     Private Sub tmrPoll_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrPoll.Tick
+        If Now > dtmDeadline Then
+            dtmDeadline = Date.MaxValue
+            Failures.Add(New TimeoutException("The screens did not finish in time"))
+            Abort()
+            Return
+        End If
         Dim arrForms As New List(Of Form)
         For Each frmOpen As Form In Application.OpenForms
             arrForms.Add(frmOpen)
@@ -59,10 +68,31 @@ Friend Module Ui
                     lstDone.Add(frmOpen)
                     lstHandlers.Remove(objHandler)
                     ' Run after this tick: the timer does not tick again while a tick runs.
-                    frmOpen.BeginInvoke(objHandler.Value, frmOpen)
+                    Dim objAction As Action(Of Form) = objHandler.Value
+                    Dim frmTarget As Form = frmOpen
+                    frmOpen.BeginInvoke(New Action(Sub() Run(objAction, frmTarget)))
                     Return
                 End If
             Next
+        Next
+    End Sub
+
+    Private Sub Run(ByVal Action As Action(Of Form), ByVal Target As Form)
+        Try
+            Action(Target)
+        Catch ex As Exception
+            Failures.Add(ex)
+            Abort()
+        End Try
+    End Sub
+
+    ''' <summary>Closes every open screen so that a failed test ends: Main quits.</summary>
+    Private Sub Abort()
+        lstHandlers.Clear()
+        For Each frmOpen As Form In Application.OpenForms
+            Dim objField As FieldInfo = frmOpen.GetType.GetField("booClosing", BindingFlags.Instance Or BindingFlags.NonPublic)
+            If objField IsNot Nothing Then objField.SetValue(frmOpen, True)
+            If frmOpen.Modal Then frmOpen.DialogResult = If(TypeOf frmOpen Is FormMain, DialogResult.OK, DialogResult.Cancel)
         Next
     End Sub
 
