@@ -42,6 +42,7 @@ Friend Module Ui
     ''' <summary>Fails the test with the first error raised on a screen.</summary>
     Public Sub Check()
         If Failures.Count > 0 Then Throw New Exception("Failure on a screen", Failures(0))
+        If lstHandlers.Count > 0 Then Throw New Exception(lstHandlers(0).Key.Name & " was not shown")
     End Sub
 
     Private Sub tmrPoll_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrPoll.Tick
