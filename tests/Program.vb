@@ -13,6 +13,7 @@ Friend Module Program
     ''' <summary>Removes what earlier runs left beside the exe.</summary>
     Public Sub Clean()
         Ui.Reset()
+        AppPath = Folder
         For Each strFile As String In {"Dakapo.sdf", "AppSettings.xml"}
             File.Delete(Folder & strFile)
         Next

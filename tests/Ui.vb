@@ -111,7 +111,7 @@ Friend Module Ui
         For Each ctlButton As Control In frmBox.Controls
             If TypeOf ctlButton Is Button Then
                 If objFallback Is Nothing Then objFallback = CType(ctlButton, Button)
-                If CType(ctlButton, Button).DialogResult = Result Then
+                If ctlButton.Text = Result.ToString Then
                     CType(ctlButton, Button).PerformClick()
                     Return
                 End If
