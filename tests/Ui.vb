@@ -24,6 +24,7 @@ Friend Module Ui
         If tmrPoll Is Nothing Then
             tmrPoll = New Timer With {.Interval = 50}
             tmrPoll.Start()
+            AddHandler Application.ThreadException, Sub(s, e) Failures.Add(e.Exception)
         End If
     End Sub
 
@@ -46,17 +47,29 @@ Friend Module Ui
     End Sub
 
     Private Sub tmrPoll_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrPoll.Tick
-        If Now > dtmDeadline Then
-            dtmDeadline = Date.MaxValue
-            Failures.Add(New TimeoutException("The screens did not finish in time"))
-            Abort()
-            Return
-        End If
+        ' An exception that leaves a tick stops the timer for good.
+        Try
+            Poll()
+        Catch ex As Exception
+            Failures.Add(ex)
+        End Try
+    End Sub
+
+    Private Function OpenForms() As List(Of Form)
         Dim arrForms As New List(Of Form)
         For Each frmOpen As Form In Application.OpenForms
             arrForms.Add(frmOpen)
         Next
-        For Each frmOpen As Form In arrForms
+        Return arrForms
+    End Function
+
+    Private Sub Poll()
+        If Now > dtmDeadline Then
+            If Failures.Count = 0 Then Failures.Add(New TimeoutException("The screens did not finish in time"))
+            Abort()
+            Return
+        End If
+        For Each frmOpen As Form In OpenForms()
             If Not frmOpen.Visible OrElse lstDone.Contains(frmOpen) Then Continue For
             If frmOpen.GetType.Name = "MessageBoxForm" Then
                 lstDone.Add(frmOpen)
@@ -90,7 +103,7 @@ Friend Module Ui
     ''' <summary>Closes every open screen so that a failed test ends: Main quits.</summary>
     Private Sub Abort()
         lstHandlers.Clear()
-        For Each frmOpen As Form In Application.OpenForms
+        For Each frmOpen As Form In OpenForms()
             Dim objField As FieldInfo = frmOpen.GetType.GetField("booClosing", BindingFlags.Instance Or BindingFlags.NonPublic)
             If objField IsNot Nothing Then objField.SetValue(frmOpen, True)
             If frmOpen.Modal Then frmOpen.DialogResult = If(TypeOf frmOpen Is FormMain, DialogResult.OK, DialogResult.Cancel)
