@@ -1,5 +1,4 @@
 Imports System.Diagnostics
-Imports System.Net.Sockets
 
 ''' <summary>The web service stand-in in stubs/, run for a test on a copy of its data.</summary>
 Friend Class DakapoServerProcess

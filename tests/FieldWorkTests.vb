@@ -129,12 +129,7 @@ Public Class FieldWorkTests
 
     <Test>
     Public Sub ObservationsAreChangedAndDeleted()
-        Ui.OnForm(Of FormCollect)(Sub(f)
-                                      Program.EnterSpecies(f, "Aeshna cyanea", "Imago", "Flug", "3")
-                                      f.btnNeuArt.PerformClick()
-                                      Program.EnterSpecies(f, "Anax imperator", "Imago", "Flug", "1")
-                                      f.btnNeuFundort.PerformClick()
-                                  End Sub)
+        Program.OnCollectTwoSpecies()
         Ui.OnForm(Of FormChange)(Sub(f)
                                      Assert.That(f.DataGrid.VisibleRowCount, [Is].GreaterThanOrEqualTo(2))
                                      f.DataGrid.CurrentRowIndex = 0

@@ -115,6 +115,16 @@ Friend Module Program
         Screen.txtAnzahl.Text = Anzahl
     End Sub
 
+    ''' <summary>The next recording screen stores Aeshna cyanea (3) and Anax imperator (1) on one sheet.</summary>
+    Public Sub OnCollectTwoSpecies()
+        Ui.OnForm(Of FormCollect)(Sub(f)
+                                      Program.EnterSpecies(f, "Aeshna cyanea", "Imago", "Flug", "3")
+                                      f.btnNeuArt.PerformClick()
+                                      Program.EnterSpecies(f, "Anax imperator", "Imago", "Flug", "1")
+                                      f.btnNeuFundort.PerformClick()
+                                  End Sub)
+    End Sub
+
     Public Sub PressEnter(ByVal Screen As Form, ByVal Handler As String)
         Screen.GetType.GetMethod(Handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Screen, New Object() {Screen, New KeyEventArgs(Keys.Enter)})
     End Sub

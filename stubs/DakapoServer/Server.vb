@@ -88,11 +88,7 @@ Public Module Server
             Dim xmlRecord As XmlElement = CType(xmlData("Datensatz"), XmlElement)
             Select Case strType
                 Case "Download/Projektliste"
-                    Dim xmlList As XmlElement = Items(xmlMessage, "Projektliste", xmlStore.DocumentElement.SelectNodes("Projekt"))
-                    For Each xmlProject As XmlElement In xmlList.ChildNodes
-                        xmlProject.InnerXml = ""
-                    Next
-                    xmlAnswer.AppendChild(xmlList)
+                    xmlAnswer.AppendChild(Items(xmlMessage, "Projektliste", xmlStore.DocumentElement.SelectNodes("Projekt"), False))
                 Case "Download/Projekt"
                     Dim xmlProject As XmlElement = Find("Projekt[@Nr='" & xmlRecord.GetAttribute("Nr") & "']")
                     Dim xmlDaten As XmlElement = Items(xmlMessage, "Projekt", Nothing)
@@ -101,11 +97,7 @@ Public Module Server
                     xmlDaten.AppendChild(xmlMessage.CreateElement("Projekt")).AppendChild(xmlSites)
                     xmlAnswer.AppendChild(xmlDaten)
                 Case "Download/Gruppenliste"
-                    Dim xmlList As XmlElement = Items(xmlMessage, "Gruppenliste", xmlStore.DocumentElement.SelectNodes("Gruppe"))
-                    For Each xmlGroup As XmlElement In xmlList.ChildNodes
-                        xmlGroup.InnerXml = ""
-                    Next
-                    xmlAnswer.AppendChild(xmlList)
+                    xmlAnswer.AppendChild(Items(xmlMessage, "Gruppenliste", xmlStore.DocumentElement.SelectNodes("Gruppe"), False))
                 Case "Download/Gruppe"
                     Dim xmlGroup As XmlElement = Find("Gruppe[@Name='" & xmlRecord.GetAttribute("Name") & "']")
                     Dim xmlGroups As XmlElement = Items(xmlMessage, "Gruppe", Nothing)
@@ -134,13 +126,14 @@ Public Module Server
         Return CType(xmlStore.DocumentElement.SelectSingleNode(Path), XmlElement)
     End Function
 
-    ' A Daten element of the given Typ holding copies of the stored items.
-    Private Function Items(ByVal Message As XmlDocument, ByVal Type As String, ByVal Nodes As XmlNodeList) As XmlElement
+    ' A Daten element of the given Typ holding copies of the stored items; a list takes them
+    ' without their children.
+    Private Function Items(ByVal Message As XmlDocument, ByVal Type As String, ByVal Nodes As XmlNodeList, Optional ByVal Deep As Boolean = True) As XmlElement
         Dim xmlDaten As XmlElement = Message.CreateElement("Daten")
         xmlDaten.SetAttribute("Typ", Type)
         If Nodes IsNot Nothing Then
             For Each xmlNode As XmlNode In Nodes
-                xmlDaten.AppendChild(Message.ImportNode(xmlNode, True))
+                xmlDaten.AppendChild(Message.ImportNode(xmlNode, Deep))
             Next
         End If
         Return xmlDaten
