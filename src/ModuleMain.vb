@@ -704,7 +704,7 @@ Friend Module ModuleMain
 				 """ zu """ & FileDestination & """ aufgetreten!" & vbNewLine & _
 				 "Versuch wiederholen?", MsgBoxStyle.YesNo, "Fehler...") = MsgBoxResult.Yes)
 			End If
-		Loop While booRetry
+		Loop While booError And booRetry
 
 		' Giving up raises ClassExceptionApplication, whose user text names the operation and the
 		' exception type.
@@ -739,7 +739,7 @@ Friend Module ModuleMain
 				 """ aufgetreten!" & vbNewLine & _
 				 "Versuch wiederholen?", MsgBoxStyle.YesNo, "Fehler...") = MsgBoxResult.Yes)
 			End If
-		Loop While booRetry
+		Loop While booError And booRetry
 
 		If booError Then
 			Throw New ClassExceptionApplication("FileDelete - " & clsException.Message, _
@@ -963,7 +963,7 @@ Friend Module ModuleMain
 				booRetry = (MsgBox("Fehler beim Schreiben der Datei """ & FileName & """ aufgetreten!" & vbNewLine & _
 				 "Versuch wiederholen?", MsgBoxStyle.YesNo, "Fehler...") = MsgBoxResult.Yes)
 			End If
-		Loop While booRetry
+		Loop While booError And booRetry
 
 		If booError Then
 			Throw New ClassExceptionApplication("SaveXML - " & clsException.Message, _

@@ -105,6 +105,25 @@ Public Class FieldWorkTests
         Assert.That(File.Exists(PathBackup & "Kartierbogen_2.xml"))
     End Sub
 
+    <Test, Timeout(60000)>
+    Public Sub ABackupWrittenOnTheSecondTryIsWrittenOnce()
+        Dim strMoved As String = PathBackup.TrimEnd(Path.DirectorySeparatorChar) & ".weg"
+        Ui.OnForm(Of FormCollect)(Sub(f)
+                                      Program.EnterSpecies(f, "Aeshna cyanea", "Imago", "Flug", "7")
+                                      Directory.Move(PathBackup, strMoved)
+                                      f.btnNeuFundort.PerformClick()
+                                  End Sub)
+        Ui.BeforeAnswer = Sub() Directory.Move(strMoved, PathBackup)
+        Ui.Answer(DialogResult.Yes)
+        Program.ShowMain(Sub(f)
+                             Program.ChooseSite(f, "Altarm")
+                             f.btnCollect.PerformClick()
+                         End Sub)
+        Assert.That(Ui.Messages, Has.Exactly(1).StartsWith("Fehler beim Schreiben der Datei"))
+        Assert.That(Program.Scalar("SELECT COUNT(*) FROM TE_Beobachtungen WHERE Anzahl=7"), [Is].EqualTo(1))
+        Assert.That(File.Exists(PathBackup & "Kartierbogen_1.xml") And File.Exists(PathBackup & "Beobachtung_1.xml"))
+    End Sub
+
     <Test>
     Public Sub VorkartierungKeepsProvisionalSheetsApart()
         Program.Execute("INSERT INTO TE_Kartierboegen (Nr, Bemerkung, Datum, Fundort, Gruppe, Mitarbeiter, Projekt, Vorlaeufig) VALUES (4, '', '" & Format(Today, "dd-MM-yyyy") & "', 'kein', 'Libellen', 1, 101, 0)")

@@ -9,6 +9,8 @@ Friend Module Ui
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Failures As New List(Of Exception)
     Private ReadOnly queAnswers As New Queue(Of DialogResult)
+    ''' <summary>Runs once, when the next message box is shown and before it is answered.</summary>
+    Public BeforeAnswer As Action
     Private ReadOnly lstHandlers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private ReadOnly lstDone As New List(Of Form)
     Private dtmDeadline As Date
@@ -18,6 +20,7 @@ Friend Module Ui
         Messages.Clear()
         Failures.Clear()
         queAnswers.Clear()
+        BeforeAnswer = Nothing
         lstHandlers.Clear()
         lstDone.Clear()
         dtmDeadline = Now.AddSeconds(90)
@@ -74,6 +77,8 @@ Friend Module Ui
             If frmOpen.GetType.Name = "MessageBoxForm" Then
                 lstDone.Add(frmOpen)
                 Messages.Add(MessageText(frmOpen))
+                If BeforeAnswer IsNot Nothing Then BeforeAnswer()
+                BeforeAnswer = Nothing
                 Press(frmOpen, If(queAnswers.Count > 0, queAnswers.Dequeue(), DialogResult.None))
                 Return
             End If
