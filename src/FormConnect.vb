@@ -148,8 +148,6 @@ Public Class FormConnect
         Dim intCount, intCountMax, intCountCumulative As Integer
         Dim booHasData As Boolean
 
-        wsDakapo.Url = PathWebservice
-
         SetStep(1)
 
         'Frage zusammenstellen
@@ -299,8 +297,6 @@ Public Class FormConnect
         Dim intCount As Integer
         Dim intCountMax As Integer
         Dim intCountCumulative As Integer
-
-        wsDakapo.Url = PathWebservice
 
         SetStep(1)
 
@@ -657,8 +653,6 @@ Public Class FormConnect
 
         Dim intIndex, intCount As Integer
 
-        wsDakapo.Url = PathWebservice
-
         SetStep(1)
 
         'Frage zusammenstellen
@@ -740,8 +734,6 @@ Public Class FormConnect
         Dim intCount As Integer
         Dim intCountMax As Integer
         Dim intCountCumulative As Integer
-
-        wsDakapo.Url = PathWebservice
 
         intProjekt = Integer.Parse(CType(Me.xmlData.FirstChild.FirstChild, Xml.XmlElement).GetAttribute("Nr"))
 
@@ -892,8 +884,6 @@ Public Class FormConnect
         Dim xmlRequest, xmlData, xmlList, xmlLoop As Xml.XmlElement
         Dim intIndex, intCount As Integer
 
-        wsDakapo.Url = PathWebservice
-
         SetStep(1)
 
         'Frage zusammenstellen
@@ -980,7 +970,6 @@ Public Class FormConnect
 
         Dim aryRows, aryTable As ArrayList
 
-        wsDakapo.Url = ModuleMain.PathWebservice
         Try
             ' Tabellen
             sqlAdapter2 = New SqlServerCe.SqlCeDataAdapter("SELECT * FROM TE_Kartierboegen ORDER BY ID ASC", DBConnection)
@@ -1246,6 +1235,7 @@ Public Class FormConnect
         strRequest = xmlRequest.OuterXml
 
         Try
+            wsDakapo.Url = PathWebservice
             strResponse = wsDakapo.Transfer(strRequest)
             xmlResponse.LoadXml(strResponse)
         Catch err

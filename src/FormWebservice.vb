@@ -43,8 +43,6 @@ Public Class FormWebservice
 
         'Webservice instanzieren
         service = New WebServiceDakapo.Dakapo()
-        'URL einstellen
-        service.Url = PathWebservice
         'Timeout einstellen
         service.Timeout = 30000 '30 Sekunden
 
@@ -63,6 +61,8 @@ Public Class FormWebservice
         ' The call runs on the UI thread and can block for up to the 30-second timeout, so the
         ' screen does not respond while it waits.
         Try
+            'URL einstellen
+            service.Url = PathWebservice
             service.Transfer("Test, " & Version)
 
             'Testresultat

@@ -54,6 +54,30 @@ Public Class ServerTests
     End Sub
 
     <Test>
+    Public Sub WebserviceTestFailsWithoutAnAddress()
+        Program.Clean()
+        Dim strResult As String = Nothing
+        Ui.OnForm(Of FormLoginAdmin)(Sub(f)
+                                         f.txtPasswort.Text = cnstAdminPasswort
+                                         f.btnOK.PerformClick()
+                                     End Sub)
+        Ui.OnForm(Of FormAdmin)(Sub(f)
+                                    f.mnuExtrasWebservice.PerformClick()
+                                    f.Close()
+                                End Sub)
+        Ui.OnForm(Of FormWebservice)(Sub(f)
+                                         f.btnTest.PerformClick()
+                                         strResult = f.lblTestResult.Text
+                                         f.Close()
+                                     End Sub)
+        Program.Start(Sub(f)
+                          f.MenuItemExtrasAdmin.PerformClick()
+                          f.btnAbbrechen.PerformClick()
+                      End Sub)
+        Assert.That(strResult, [Is].EqualTo("Fehlgeschlagen"))
+    End Sub
+
+    <Test>
     Public Sub ProjectsAndGroupsAreLoadedIntoTheMainScreen()
         Using objServer As New DakapoServerProcess
             Program.Fresh()
@@ -112,6 +136,26 @@ Public Class ServerTests
             Assert.That(Directory.GetFiles(PathBackup, "Kartierbogen_*.xml"), [Is].Empty)
             Assert.That(Directory.GetFiles(PathBackup, "Beobachtung_*.xml"), [Is].Empty)
         End Using
+    End Sub
+
+    <Test>
+    Public Sub SendingToAMalformedAddressKeepsTheSheets()
+        Program.Fresh()
+        PathWebservice = DakapoServerProcess.Url.Replace("http://", "")
+        Program.MasterData()
+        Program.Login(1, "anna", "libelle")
+        Ui.OnForm(Of FormCollect)(Sub(f)
+                                      Program.EnterSpecies(f, "Aeshna cyanea", "Imago", "Flug", "3")
+                                      f.btnNeuFundort.PerformClick()
+                                  End Sub)
+        Program.ShowMain(Sub(f)
+                             Program.ChooseSite(f, "Altarm")
+                             f.btnCollect.PerformClick()
+                             f.mnuExtrasSendeDaten.PerformClick()
+                         End Sub)
+        Assert.That(Ui.Messages, [Is].EqualTo({"Fehler bei Übermittlung!"}))
+        Assert.That(Program.Scalar("SELECT COUNT(*) FROM TE_Beobachtungen"), [Is].EqualTo(1))
+        Assert.That(File.Exists(PathBackup & "Kartierbogen_1.xml") And File.Exists(PathBackup & "Beobachtung_1.xml"))
     End Sub
 
     <Test>
