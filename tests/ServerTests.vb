@@ -115,21 +115,7 @@ Public Class ServerTests
     <Test>
     Public Sub SendingUploadsEachSheetAndRemovesItLocally()
         Using objServer As New DakapoServerProcess
-            Program.Fresh()
-            PathWebservice = DakapoServerProcess.Url
-            Program.MasterData()
-            Program.Login(1, "anna", "libelle")
-            Ui.OnForm(Of FormCollect)(Sub(f)
-                                          Program.EnterSpecies(f, "Aeshna cyanea", "Imago", "Flug", "3")
-                                          f.btnNeuFundort.PerformClick()
-                                      End Sub)
-            Program.ShowMain(Sub(f)
-                                 Program.ChooseSite(f, "Altarm")
-                                 f.btnCollect.PerformClick()
-                                 Assert.That(Directory.GetFiles(PathBackup, "Kartierbogen_*.xml"), Has.Length.EqualTo(1))
-                                 f.mnuExtrasSendeDaten.PerformClick()
-                                 Assert.That(f.mnuExtrasSendeDaten.Enabled, [Is].False)
-                             End Sub)
+            Assert.That(RecordAndSend(DakapoServerProcess.Url), [Is].False)
             Assert.That(objServer.Uploads, Does.Contain("Fundort=""Altarm""").And.Contain("ArtID=""501""").And.Contain("Login=""anna"""))
             Assert.That(Program.Scalar("SELECT COUNT(*) FROM TE_Kartierboegen"), [Is].EqualTo(0))
             Assert.That(Program.Scalar("SELECT COUNT(*) FROM TE_Beobachtungen"), [Is].EqualTo(0))
@@ -140,19 +126,7 @@ Public Class ServerTests
 
     <Test>
     Public Sub SendingToAMalformedAddressKeepsTheSheets()
-        Program.Fresh()
-        PathWebservice = DakapoServerProcess.Url.Replace("http://", "")
-        Program.MasterData()
-        Program.Login(1, "anna", "libelle")
-        Ui.OnForm(Of FormCollect)(Sub(f)
-                                      Program.EnterSpecies(f, "Aeshna cyanea", "Imago", "Flug", "3")
-                                      f.btnNeuFundort.PerformClick()
-                                  End Sub)
-        Program.ShowMain(Sub(f)
-                             Program.ChooseSite(f, "Altarm")
-                             f.btnCollect.PerformClick()
-                             f.mnuExtrasSendeDaten.PerformClick()
-                         End Sub)
+        RecordAndSend(DakapoServerProcess.Url.Replace("http://", ""))
         Assert.That(Ui.Messages, [Is].EqualTo({"Fehler bei Übermittlung!"}))
         Assert.That(Program.Scalar("SELECT COUNT(*) FROM TE_Beobachtungen"), [Is].EqualTo(1))
         Assert.That(File.Exists(PathBackup & "Kartierbogen_1.xml") And File.Exists(PathBackup & "Beobachtung_1.xml"))
@@ -169,5 +143,26 @@ Public Class ServerTests
         End Using
         Assert.That(Ui.Messages, [Is].EqualTo({"Fehler bei Übermittlung!", "Anfrage fehlgeschlagen!"}))
     End Sub
+
+    ''' <summary>Anna records one sheet at Altarm, with its backup file, and sends it to the address; tells whether Daten senden is still offered then.</summary>
+    Private Function RecordAndSend(ByVal Address As String) As Boolean
+        Dim booOffered As Boolean
+        Program.Fresh()
+        PathWebservice = Address
+        Program.MasterData()
+        Program.Login(1, "anna", "libelle")
+        Ui.OnForm(Of FormCollect)(Sub(f)
+                                      Program.EnterSpecies(f, "Aeshna cyanea", "Imago", "Flug", "3")
+                                      f.btnNeuFundort.PerformClick()
+                                  End Sub)
+        Program.ShowMain(Sub(f)
+                             Program.ChooseSite(f, "Altarm")
+                             f.btnCollect.PerformClick()
+                             Assert.That(Directory.GetFiles(PathBackup, "Kartierbogen_*.xml"), Has.Length.EqualTo(1))
+                             f.mnuExtrasSendeDaten.PerformClick()
+                             booOffered = f.mnuExtrasSendeDaten.Enabled
+                         End Sub)
+        Return booOffered
+    End Function
 
 End Class
