@@ -526,7 +526,8 @@ Public Class FormDatabase
                         For Each colNew In tblData.Columns
                             ' ID is stored only on the root element and never in "Daten". A
                             ' restore therefore never writes an ID from the file into the table.
-                            If Not colNew.ColumnName = "ID" Then
+                            ' An empty (null) column is left out, and a restore leaves it empty.
+                            If Not colNew.ColumnName = "ID" AndAlso Not IsDBNull(rowNew.Item(colNew.ColumnName)) Then
                                 xelElement.SetAttribute(colNew.ColumnName, rowNew.Item(colNew.ColumnName))
                             End If
                         Next
@@ -584,6 +585,7 @@ Public Class FormDatabase
         Dim arlChild As ArrayList
         Dim strIDOld As String
         Dim strIDNew As String
+        Dim rdrID As SqlCeDataReader
 
         'File stuff...
         Dim xdoFile As New XmlDocument
@@ -741,13 +743,31 @@ Public Class FormDatabase
                     'Feedback
                     LogAction("Kartierbogen ID " & strIDOld & " -> " & strIDNew, False)
 
+                    ' The backup files of these observations get the new sheet ID as well.
+                    cmdCom = New SqlCeCommand("SELECT ID FROM TE_Beobachtungen WHERE (Kartierbogen=@KartierbogenAlt)", DBConnection)
+                    cmdCom.Parameters.Add(New SqlCeParameter("@KartierbogenAlt", strIDOld))
+                    rdrID = cmdCom.ExecuteReader()
+                    While rdrID.Read()
+                        strDatei = PathBackup & "Beobachtung_" & rdrID.Item("ID") & ".xml"
+                        If File.Exists(strDatei) Then
+                            xdoDatei = New XmlDocument
+                            xdoDatei.Load(strDatei)
+                            CType(xdoDatei.GetElementsByTagName("Daten").Item(0), XmlElement).SetAttribute("Kartierbogen", strIDNew)
+                            xdoDatei.Save(strDatei)
+                        End If
+                    End While
+                    rdrID.Close()
+                    cmdCom.Dispose()
+
                     ' Example: Kartierbogen_5.xml is restored as ID 12, so every observation with
                     ' Kartierbogen=5 is set to 12. The cleanup below then deletes
                     ' Kartierbogen_5.xml, and the backup stage writes Kartierbogen_12.xml.
+                    ' The new ID is stored negated until all sheets are relinked, so an old ID 12
+                    ' later in the list does not take these observations along.
                     cmdCom = New SqlCeCommand("UPDATE TE_Beobachtungen" & _
                                               " SET Kartierbogen=@KartierbogenNeu" & _
                                               " WHERE (Kartierbogen=@KartierbogenAlt)", DBConnection)
-                    cmdCom.Parameters.Add(New SqlCeParameter("@KartierbogenNeu", strIDNew))
+                    cmdCom.Parameters.Add(New SqlCeParameter("@KartierbogenNeu", -CInt(strIDNew)))
                     cmdCom.Parameters.Add(New SqlCeParameter("@KartierbogenAlt", strIDOld))
                     cmdCom.ExecuteNonQuery()
                     cmdCom.Dispose()
@@ -757,6 +777,10 @@ Public Class FormDatabase
                     ProgressStep(1)
 
                 Next
+
+                cmdCom = New SqlCeCommand("UPDATE TE_Beobachtungen SET Kartierbogen=-Kartierbogen WHERE (Kartierbogen<0)", DBConnection)
+                cmdCom.ExecuteNonQuery()
+                cmdCom.Dispose()
 
                 ProgressFinish()
 
@@ -809,7 +833,7 @@ Public Class FormDatabase
                         'Create Daten
                         xelElement = xdoDatei.CreateElement("Daten")
                         For Each colNew In tblData.Columns
-                            If Not colNew.ColumnName = "ID" Then
+                            If Not colNew.ColumnName = "ID" AndAlso Not IsDBNull(rowNew.Item(colNew.ColumnName)) Then
                                 xelElement.SetAttribute(colNew.ColumnName, rowNew.Item(colNew.ColumnName))
                             End If
                         Next

@@ -123,6 +123,27 @@ Public Class AdminTests
     End Sub
 
     <Test>
+    Public Sub RecoveryIntoANewDatabaseKeepsEachObservationOnItsSheet()
+        Program.Fresh()
+        For intID As Integer = 1 To 3
+            File.WriteAllText(PathBackup & "Kartierbogen_" & intID & ".xml", "<Kartierbogen ID=""" & intID & """><Daten Nr=""" & intID & """ Fundort=""Altarm"" /></Kartierbogen>")
+            File.WriteAllText(PathBackup & "Beobachtung_" & intID & ".xml", "<Beobachtung ID=""" & intID & """><Daten Anzahl=""" & intID & """ Kartierbogen=""" & intID & """ /></Beobachtung>")
+        Next
+
+        Dim frmDatabase As New FormDatabase(FormDatabase.enumDatabaseIssue.DataRecover)
+        frmDatabase.Show()
+        frmDatabase.ProcessIssue()
+        frmDatabase.Dispose()
+
+        Assert.That(Ui.Messages, [Is].Empty)
+        Assert.That(Program.Scalar("SELECT COUNT(*) FROM TE_Beobachtungen b JOIN TE_Kartierboegen k ON b.Kartierbogen=k.ID WHERE b.Anzahl=k.Nr"), [Is].EqualTo(3))
+        For intID As Integer = 1 To 3
+            Assert.That(File.Exists(PathBackup & "Kartierbogen_" & intID & ".xml"))
+            Assert.That(File.ReadAllText(PathBackup & "Beobachtung_" & intID & ".xml"), Does.Contain("Kartierbogen=""" & CStr(Program.Scalar("SELECT Kartierbogen FROM TE_Beobachtungen WHERE ID=" & intID)) & """"))
+        Next
+    End Sub
+
+    <Test>
     Public Sub BackupsLeftInTheTempFolderAreMovedDeletedOrKept()
         Program.Clean()
         Dim strTemp As String = Path.GetTempPath
