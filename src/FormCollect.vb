@@ -1379,6 +1379,9 @@ Public Class FormCollect
             Catch e As Exception
 
                 HandleException("FormCollect.SaveBeobachtung", e, True)
+                FormEnable()
+
+                Return False
 
             Finally
 

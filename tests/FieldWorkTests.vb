@@ -125,6 +125,25 @@ Public Class FieldWorkTests
     End Sub
 
     <Test>
+    Public Sub AFailedInsertKeepsTheSpeciesAndWritesNoBackup()
+        Program.Execute("CREATE TRIGGER Voll BEFORE INSERT ON TE_Beobachtungen BEGIN SELECT RAISE(ABORT, 'voll'); END")
+        Dim strName As String = Nothing
+        Ui.OnForm(Of FormCollect)(Sub(f)
+                                      Program.EnterSpecies(f, "Aeshna cyanea", "Imago", "Flug", "3")
+                                      f.btnNeuArt.PerformClick()
+                                      strName = f.txtName.Text
+                                      f.btnAbbrechen.PerformClick()
+                                  End Sub)
+        Program.ShowMain(Sub(f)
+                             Program.ChooseSite(f, "Altarm")
+                             f.btnCollect.PerformClick()
+                         End Sub)
+        Assert.That(Ui.Messages, Has.Exactly(1).StartsWith("Es ist ein Fehler"))
+        Assert.That(strName, [Is].EqualTo("Aeshna cyanea"))
+        Assert.That(Directory.GetFiles(PathBackup, "Beobachtung_*.xml"), [Is].Empty)
+    End Sub
+
+    <Test>
     Public Sub VorkartierungKeepsProvisionalSheetsApart()
         Program.Execute("INSERT INTO TE_Kartierboegen (Nr, Bemerkung, Datum, Fundort, Gruppe, Mitarbeiter, Projekt, Vorlaeufig) VALUES (4, '', '" & Format(Today, "dd-MM-yyyy") & "', 'kein', 'Libellen', 1, 101, 0)")
         Dim arrSheets As New List(Of String)
