@@ -685,6 +685,9 @@ Public Class FormMain
         CurrentFormConnectProjekt.EnableClose = False
         CurrentFormConnectProjekt.Show()
         If CurrentFormConnectProjekt.ProcessIssue() = True Then
+          ' As in UpdateGruppen, FormEnable runs first, so the fields that FillProjekte's reset
+          ' disables stay disabled.
+          FormEnable()
           '
           'Projekte-Daten neu ausfüllen
           '

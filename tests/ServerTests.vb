@@ -84,13 +84,13 @@ Public Class ServerTests
             PathWebservice = DakapoServerProcess.Url
             Program.Login(2, "bernd", "amsel")
             Dim arrSites As New List(Of String)
-            Ui.OnForm(Of FormSelect)(Sub(f) Program.Choose(f, "102"))
+            Dim booEnabled As Boolean = True
             Ui.OnForm(Of FormSelect)(Sub(f) Program.Choose(f, "102"))
             Ui.OnForm(Of FormSelect)(Sub(f) Program.Choose(f, "Libellen"))
             Ui.OnForm(Of FormSelect)(Sub(f) Program.Choose(f, "Libellen"))
+            Ui.OnForm(Of FormSelect)(Sub(f) Program.Choose(f, "102"))
             Program.Execute("INSERT INTO TE_Fundorte (ID, ProjektNr, Text) VALUES (2001, 102, 'Alter Name')")
             Program.ShowMain(Sub(f)
-                                 f.mnuExtrasLadeProjekte.PerformClick()
                                  f.mnuExtrasLadeProjekte.PerformClick()
                                  Program.Choose(f.cmbProjekt, "102, Heidemoor")
                                  For Each objItem As Object In f.cmbFundort.Items
@@ -99,8 +99,12 @@ Public Class ServerTests
                                  f.mnuExtrasLadeGruppen.PerformClick()
                                  f.mnuExtrasLadeGruppen.PerformClick()
                                  Program.Choose(f.cmbGruppe, "Libellen")
+                                 Program.Choose(f.cmbFundort, "Moorsee")
+                                 f.mnuExtrasLadeProjekte.PerformClick()
+                                 booEnabled = f.cmbGruppe.Enabled Or f.cmbFundort.Enabled Or f.btnCollect.Enabled
                              End Sub)
             Assert.That(arrSites, [Is].EqualTo({"[Bitte Fundort auswählen]", "[Vorläufiger Fundort]", "Birkenbruch", "Moorsee"}))
+            Assert.That(booEnabled, [Is].False)
             Assert.That(Ui.Messages, [Is].Empty)
             Assert.That(Program.Scalar("SELECT COUNT(*) FROM TE_Projekte"), [Is].EqualTo(1))
             Assert.That(Program.Scalar("SELECT COUNT(*) FROM TE_Gruppen"), [Is].EqualTo(1))
