@@ -245,6 +245,7 @@ Public Class FormConnect
                         Action = "Abbruch..."
                         'Cache zurücknehmen
                         sqlCommand.ExecuteNonQuery()
+                        sqlTable.RejectChanges()
 
                         booSuccess = False
                     End If
@@ -627,6 +628,7 @@ Public Class FormConnect
                     Loop
                 Catch ex As Exception
                     MsgBox("Fehler beim Datenbankupdate (" & ex.GetType.ToString & "). Bitte versuchen Sie es erneut.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Datenbankupdate...")
+                    booSuccess = False
                 End Try
             Else
                 MsgBox("Anfrage fehlgeschlagen!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Anfrage...")

@@ -31,7 +31,8 @@ Public Class FormSelectDirectory
 
         Try
             ' The selected path already ends with a separator, so the typed name can be
-            ' appended directly.
+            ' appended directly. An existing folder already has its node, so it is refused.
+            If Directory.Exists(Me.GetFullPath(Me.tvSelect.SelectedNode) & Me.txtCreate.Text) Then Throw New IOException(Me.txtCreate.Text)
             Directory.CreateDirectory(Me.GetFullPath(Me.tvSelect.SelectedNode) & Me.txtCreate.Text)
         Catch ex As Exception
             MsgBox("Verzeichnis konnte nicht angelegt werden.", MsgBoxStyle.Exclamation, "Verzeichnis anlegen...")

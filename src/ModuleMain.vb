@@ -832,6 +832,7 @@ Friend Module ModuleMain
 					Dim objEngine As SqlCeEngine
 					objEngine = New SqlCeEngine(strConnection)
 					objEngine.CreateDatabase()
+					objEngine.Dispose()
 					Try
 						Dim strFileText As String
 						Dim strCommand As String
