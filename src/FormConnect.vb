@@ -229,7 +229,7 @@ Public Class FormConnect
                         xmlData = xmlData.NextSibling
 
                         intCount += 1
-                        If intCount >= 20 Then
+                        If intCount >= cnstDBChangesBeforeCommit Then
                             UpdateDB(sqlAdapter, sqlTable)
                             intCount = 0
                         End If
@@ -377,7 +377,7 @@ Public Class FormConnect
 
                                     intCount += 1
                                     ProgressStep(1)
-                                    If intCount >= 20 Then
+                                    If intCount >= cnstDBChangesBeforeCommit Then
                                         UpdateDB(sqlAdapter, sqlTable)
                                         intCount = 0
                                     End If
@@ -422,7 +422,7 @@ Public Class FormConnect
                                     End If
 
                                     ProgressStep(1)
-                                    If intCount >= 20 Then
+                                    If intCount >= cnstDBChangesBeforeCommit Then
                                         UpdateDB(sqlAdapter, sqlTable)
                                         intCount = 0
                                     End If
@@ -468,7 +468,7 @@ Public Class FormConnect
                                     End If
 
                                     ProgressStep(1)
-                                    If intCount >= 20 Then
+                                    If intCount >= cnstDBChangesBeforeCommit Then
                                         UpdateDB(sqlAdapter, sqlTable)
                                         intCount = 0
                                     End If
@@ -515,7 +515,7 @@ Public Class FormConnect
                                     End If
 
                                     ProgressStep(1)
-                                    If intCount >= 20 Then
+                                    If intCount >= cnstDBChangesBeforeCommit Then
                                         UpdateDB(sqlAdapter, sqlTable)
                                         intCount = 0
                                     End If
@@ -562,7 +562,7 @@ Public Class FormConnect
 
                                     intCount += 1
                                     ProgressStep(1)
-                                    If intCount >= 20 Then
+                                    If intCount >= cnstDBChangesBeforeCommit Then
                                         UpdateDB(sqlAdapter, sqlTable)
                                         intCount = 0
                                     End If
@@ -605,7 +605,7 @@ Public Class FormConnect
                                     End If
 
                                     ProgressStep(1)
-                                    If intCount >= 20 Then
+                                    If intCount >= cnstDBChangesBeforeCommit Then
                                         UpdateDB(sqlAdapter, sqlTable)
                                         intCount = 0
                                     End If
@@ -840,7 +840,7 @@ Public Class FormConnect
 
                     intCount += 1
                     ProgressStep(1)
-                    If intCount >= 20 Then
+                    If intCount >= cnstDBChangesBeforeCommit Then
                         UpdateDB(sqlAdapter, sqlTable)
                         intCount = 0
                     End If
@@ -1079,7 +1079,7 @@ Public Class FormConnect
                             sqlRow2.Delete()
 
                             intCount += 1
-                            If intCount >= 20 Then
+                            If intCount >= cnstDBChangesBeforeCommit Then
                                 UpdateDB(sqlAdapter2, sqlTable2)
                                 intCount = 0
                             End If
@@ -1103,7 +1103,7 @@ Public Class FormConnect
 
                                 'speichern
                                 intCountsqlPerform += 1
-                                If intCountsqlPerform >= 20 Then
+                                If intCountsqlPerform >= cnstDBChangesBeforeCommit Then
                                     UpdateDB(sqlAdapter, sqlTable)
                                     intCountsqlPerform = 0
                                 End If

@@ -150,13 +150,13 @@ Friend Module ModuleTrace
     ''' </summary>
     Public Sub TraceError(ByVal Caller As String, ByVal AnException As Exception)
         If enumLevel >= TraceLevel.LevelError Then
-            WriteTrace(Caller, AnException.ToString() + vbCrLf + AnException.Message, 1)
+            WriteTrace(Caller, AnException.ToString() + vbCrLf + AnException.Message, TraceLevel.LevelError)
         End If
     End Sub
 
     Public Sub TraceInformation(ByVal Caller As String, ByVal Text As String)
         If enumLevel >= TraceLevel.LevelInformation Then
-            WriteTrace(Caller, Text, 3)
+            WriteTrace(Caller, Text, TraceLevel.LevelInformation)
         End If
     End Sub
 
@@ -175,13 +175,13 @@ Friend Module ModuleTrace
                                 "MemoryLoad=" & ms.dwMemoryLoad.ToString() & "/" & _
                                 "TotalPage=" & ms.dwTotalPageFile.ToString() & "," & _
                                 "TotalPhysical=" & ms.dwTotalPhys.ToString() & "," & _
-                                "TotalVirtual=" & ms.dwTotalVirtual.ToString() & ")", 3)
+                                "TotalVirtual=" & ms.dwTotalVirtual.ToString() & ")", TraceLevel.LevelInformation)
         End If
     End Sub
 
     Public Sub TraceWarning(ByVal Caller As String, ByVal Text As String)
         If enumLevel >= TraceLevel.LevelWarning Then
-            WriteTrace(Caller, Text, 2)
+            WriteTrace(Caller, Text, TraceLevel.LevelWarning)
         End If
     End Sub
 
