@@ -163,8 +163,8 @@ Public Class FormChange
     ''' A missing element raises a NullReferenceException. A missing attribute gives an empty
     ''' string.
     ''' </summary>
-    Private Function GetParameter(ByVal strType As Object, ByVal strKey As Object) As String
-        Return CType(CType(CType(Me.xmlParameter.FirstChild, Xml.XmlElement).GetElementsByTagName(CStr(strType)).Item(0), Xml.XmlElement).GetAttribute(CStr(strKey)), String)
+    Private Function GetParameter(ByVal strType As String, ByVal strKey As String) As String
+        Return CType(CType(Me.xmlParameter.FirstChild, Xml.XmlElement).GetElementsByTagName(strType).Item(0), Xml.XmlElement).GetAttribute(strKey)
     End Function
 
     Private Function GetSelectedRow() As DataRow

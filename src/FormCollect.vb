@@ -130,7 +130,7 @@ Public Class FormCollect
         Get
 
             ' Return enumMode
-            Dim strMode As String = CType(CType(xmlParameter.FirstChild, XmlElement).GetAttribute("Mode"), String)
+            Dim strMode As String = CType(xmlParameter.FirstChild, XmlElement).GetAttribute("Mode")
 
             ' The attribute is compared against the enum member names, so it must read exactly
             ' "ModeNew" or "ModeChange". Any other text yields ModeUnknown.
@@ -169,7 +169,7 @@ Public Class FormCollect
         ' Fourth column
         txtName.Enabled = cmbSynonymtyp.SelectedIndex > 0 And cmbSynonymtyp.Enabled
         lblName.Enabled = txtName.Enabled
-        btnNameLookup.Enabled = txtName.Enabled AndAlso CType(txtName.Text.Length > 0, Boolean)
+        btnNameLookup.Enabled = txtName.Enabled AndAlso txtName.Text.Length > 0
 
         Select Case cmbSynonymtyp.SelectedIndex
 
@@ -187,10 +187,10 @@ Public Class FormCollect
 
         ' Everything that depends on the species requires a name confirmed by lookup, not just
         ' typed text.
-        MenuItemSynonymliste.Enabled = CType((txtName.Text.Length > 0 AndAlso txtName.Enabled AndAlso NameConfirmed), Boolean)
+        MenuItemSynonymliste.Enabled = txtName.Text.Length > 0 AndAlso txtName.Enabled AndAlso NameConfirmed
 
         ' Fifth, sixth seventh and eight column
-        cmbStadium.Enabled = CType((txtName.Text.Length > 0 AndAlso txtName.Enabled AndAlso NameConfirmed), Boolean)
+        cmbStadium.Enabled = txtName.Text.Length > 0 AndAlso txtName.Enabled AndAlso NameConfirmed
         lblStadium.Enabled = cmbStadium.Enabled
         cmbVerhalten.Enabled = cmbStadium.Enabled AndAlso cmbStadium.SelectedIndex > 0
         lblVerhalten.Enabled = cmbVerhalten.Enabled
@@ -199,15 +199,15 @@ Public Class FormCollect
         lblSonstiges.Visible = mnuExtrasOther.Checked
         ' Sonstiges becomes editable only after an Anzahl has been entered. Its visibility follows
         ' the menu check.
-        lblSonstiges.Enabled = txtAnzahl.Enabled AndAlso CType(txtAnzahl.Text.Length > 0, Boolean)
+        lblSonstiges.Enabled = txtAnzahl.Enabled AndAlso txtAnzahl.Text.Length > 0
         txtSonstiges.Visible = lblSonstiges.Visible
         txtSonstiges.Enabled = lblSonstiges.Enabled
 
         ' Add new species
-        btnNeuArt.Enabled = CType((txtAnzahl.Enabled AndAlso txtAnzahl.Text.Length > 0 AndAlso NameConfirmed), Boolean)
+        btnNeuArt.Enabled = txtAnzahl.Enabled AndAlso txtAnzahl.Text.Length > 0 AndAlso NameConfirmed
 
         ' Add new Fundort
-        btnNeuFundort.Enabled = btnNeuArt.Enabled OrElse CType((mnuExtrasVorkartierung.Checked AndAlso booFirstSave), Boolean)
+        btnNeuFundort.Enabled = btnNeuArt.Enabled OrElse (mnuExtrasVorkartierung.Checked AndAlso booFirstSave)
 
         ' Save an empty Kartierbogen
         mnuExtrasSaveEmpty.Enabled = Not booFundortVorlaeufig AndAlso Not mnuExtrasVorkartierung.Checked AndAlso booNewKartierbogen
@@ -738,14 +738,14 @@ Public Class FormCollect
                 If .Read Then
 
                     ' MAX over no rows is NULL, so the first sheet of the set gets Nr 1.
-                    If CType(.Item("Nummer"), [Object]) Is Convert.DBNull Then
+                    If .Item("Nummer") Is Convert.DBNull Then
 
                         intNextKartierbogenNr = 1
 
                     Else
 
                         ' Example: existing Nr 1, 2 and 4 give 5. Gaps are not refilled.
-                        intNextKartierbogenNr = CInt(CType(.Item("Nummer"), [Object]) + 1)
+                        intNextKartierbogenNr = CInt(.Item("Nummer") + 1)
 
                     End If
 
@@ -777,11 +777,11 @@ Public Class FormCollect
     '**********************************************************
     '*  Subroutine to read a parameter from GUI environment   *
     '**********************************************************
-    Private Function GetParameter(ByVal strType As [Object], ByVal strKey As [Object]) As String
+    Private Function GetParameter(ByVal strType As String, ByVal strKey As String) As String
         ' Reads attribute strKey of the first element named strType below the root element. A
         ' missing attribute gives an empty string, and a missing element raises a
         ' NullReferenceException.
-        Return CType(CType(CType(xmlParameter.FirstChild, XmlElement).GetElementsByTagName(CStr(strType)).Item(0), XmlElement).GetAttribute(CStr(strKey)), String)
+        Return CType(CType(xmlParameter.FirstChild, XmlElement).GetElementsByTagName(strType).Item(0), XmlElement).GetAttribute(strKey)
     End Function
     '************************************************************
     '* Function to figure out if a Beobachtung already has been *
@@ -815,7 +815,7 @@ Public Class FormCollect
 
                 If .Read Then
 
-                    booHasBeobachtung = CType((CType(.Item("Anzahl"), [Object]) > 0), Boolean)
+                    booHasBeobachtung = .Item("Anzahl") > 0
 
                 End If
 
@@ -846,7 +846,7 @@ Public Class FormCollect
         objParameterRow = DataRow               ' Save parameter data row
 
         ' Variable for vorläufigen Fundort
-        booFundortVorlaeufig = CType((GetParameter("Fundort", "Text") = "kein"), Boolean)
+        booFundortVorlaeufig = (GetParameter("Fundort", "Text") = "kein")
 
         ' A Fundort text of "kein" marks a vorläufiger Fundort. The 0/1 form goes into SQL filters
         ' and into the Vorlaeufig column.
@@ -886,10 +886,10 @@ Public Class FormCollect
         lblGruppeValue.Text = GetParameter("Gruppe", "Text")
 
         ' Menus
-        mnuExtrasVorkartierung.Enabled = Not (Mode = enumMode.ModeChange) And CType(GetParameter("Fundort", "Text") = "kein", Boolean)   ' Vorkartierung
+        mnuExtrasVorkartierung.Enabled = Not (Mode = enumMode.ModeChange) And GetParameter("Fundort", "Text") = "kein"   ' Vorkartierung
         ' Vorkartierung is offered only for new entries at a vorläufiger Fundort. The stored
         ' preference applies only when the item is enabled.
-        mnuExtrasVorkartierung.Checked = CType(PreferredVorkartierung And mnuExtrasVorkartierung.Enabled, Boolean)
+        mnuExtrasVorkartierung.Checked = PreferredVorkartierung And mnuExtrasVorkartierung.Enabled
         mnuExtrasOther.Checked = PreferredOther   ' Sonstiges
 
         ' Run for mode "change"
@@ -943,7 +943,7 @@ Public Class FormCollect
     '***************************************************************************
     '* Function to figure if Beoachtung is the only one in this KartierbogenID *
     '***************************************************************************
-    Private Function IsOnlyBeobachtung(ByVal KartierbogenID As Integer, ByVal BeobachtungID As Integer) As Object
+    Private Function IsOnlyBeobachtung(ByVal KartierbogenID As Integer, ByVal BeobachtungID As Integer) As Boolean
 
         ' Define variables
         Dim booIsOnlyBeobachtung As Boolean = True
@@ -1144,7 +1144,7 @@ Public Class FormCollect
         Else
             ' The local flag stays False, so cancelling the dialog keeps the current confirmation
             ' state.
-            NameConfirmed = CType((booNameConfirmed Or NameConfirmed), Boolean)
+            NameConfirmed = booNameConfirmed Or NameConfirmed
         End If
 
         ClearObject(objSelect)
@@ -1308,7 +1308,7 @@ Public Class FormCollect
         ElseIf Mode = enumMode.ModeChange Then
 
             ' In change mode a matching record is allowed only when it is the record being edited.
-            If Not CType(IsOnlyBeobachtung(intKartierbogenID, CType(objParameterRow.Item("ID"), Integer)), Boolean) Then
+            If Not IsOnlyBeobachtung(intKartierbogenID, CType(objParameterRow.Item("ID"), Integer)) Then
                 ' Has already been registered
                 MsgBox("Dieser Eintrag ist bereits vorhanden.", MsgBoxStyle.Exclamation, "Doppelter Eintrag...")
                 FormEnable()
@@ -1398,7 +1398,7 @@ Public Class FormCollect
 
                 ' Change mode only writes the values into the passed DataRow. No database command
                 ' is issued here.
-                objParameterRow.Item(CStr(xmlAttribut.Name)) = CType(xmlAttribut.Value, String)
+                objParameterRow.Item(xmlAttribut.Name) = xmlAttribut.Value
 
             Next
             ' intID
@@ -1646,7 +1646,7 @@ Public Class FormCollect
     Private Sub cmbKartierbogen_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbKartierbogen.SelectedIndexChanged
 
         ' Set global values
-        booNewKartierbogen = CType((cmbKartierbogen.SelectedIndex = 0), Boolean)
+        booNewKartierbogen = (cmbKartierbogen.SelectedIndex = 0)
 
         ' Adjust GUI
         CheckSelections()
@@ -1841,7 +1841,7 @@ Public Class FormCollect
     Private Sub mnuExtrasOther_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExtrasOther.Click
 
         ' Toggle check state
-        mnuExtrasOther.Checked = CType(Not mnuExtrasOther.Checked, Boolean)
+        mnuExtrasOther.Checked = Not mnuExtrasOther.Checked
         ' Stored as a preference that Init reads for the next form.
         PreferredOther = mnuExtrasOther.Checked
 
@@ -1869,7 +1869,7 @@ Public Class FormCollect
     Private Sub mnuExtrasVorkartierung_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExtrasVorkartierung.Click
 
         ' Toggle check state
-        mnuExtrasVorkartierung.Checked = CType(Not mnuExtrasVorkartierung.Checked, Boolean)
+        mnuExtrasVorkartierung.Checked = Not mnuExtrasVorkartierung.Checked
         ' Stored as a preference, which Init applies only when the menu item is enabled.
         PreferredVorkartierung = mnuExtrasVorkartierung.Checked
 
@@ -1977,7 +1977,7 @@ Public Class FormCollect
     Private Sub txtSonstiges_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSonstiges.TextChanged
         ' The text is kept even while the field is hidden, and SaveBeobachtung writes it
         ' regardless of the Sonstiges menu state.
-        strSonstiges = CType(txtSonstiges.Text, String) ' Read text
+        strSonstiges = txtSonstiges.Text ' Read text
     End Sub
 #End Region
 

@@ -89,11 +89,11 @@ Public Class FormConnect
             System.Windows.Forms.Application.DoEvents()
         End Set
     End Property
-    Private Property ProgressAction() As Object
+    Private Property ProgressAction() As String
         Get
             Return lblProgressAction.Text
         End Get
-        Set(ByVal Value As Object)
+        Set(ByVal Value As String)
             lblProgressAction.Text = Value
             Application.DoEvents()
         End Set

@@ -587,7 +587,7 @@ Public Class FormMain
         Dim xmlTaskList As XmlElement = xmlTarget.CreateElement("Gruppe")
         xmlTarget.AppendChild(xmlTaskList)
         Dim xmlTask As XmlElement = xmlTarget.CreateElement("Gruppe")
-        xmlTask.SetAttribute("Name", CType(CType(CurrentFormSelect.SelectedElement, XmlNode).FirstChild, XmlElement).GetAttribute("Name"))
+        xmlTask.SetAttribute("Name", CType(CurrentFormSelect.SelectedElement.FirstChild, XmlElement).GetAttribute("Name"))
         xmlTaskList.AppendChild(xmlTask)
         ' The list connect form is released before the download form reuses the variable.
         ClearObject(CurrentFormConnect)
@@ -677,7 +677,7 @@ Public Class FormMain
         Dim xmlTaskList As XmlElement = xmlTarget.CreateElement("Projekt")
         xmlTarget.AppendChild(xmlTaskList)
         Dim xmlTask As XmlElement = xmlTarget.CreateElement("Projekt")
-        xmlTask.SetAttribute("Nr", CType(CType(CurrentFormSelect.SelectedElement, XmlNode).FirstChild, XmlElement).GetAttribute("Nr"))
+        xmlTask.SetAttribute("Nr", CType(CurrentFormSelect.SelectedElement.FirstChild, XmlElement).GetAttribute("Nr"))
         xmlTaskList.AppendChild(xmlTask)
         ' A separate variable keeps the list connect form alive until it is released at the end of
         ' the method.

@@ -55,7 +55,7 @@ Friend Module ModuleTrace
     ''' Builds AppPath &amp; "Debug\Trace" plus a suffix and ".xel", e.g. "Trace yyyy-MM.xel" for
     ''' monthly. Single type gives plain "Trace.xel".
     ''' </summary>
-    Private Function TraceFileName() As Object
+    Private Function TraceFileName() As String
         Dim strPath As String = AppPath & "Debug\"
         Dim strFileName As String = strPath & "Trace"
         Select Case enumType
@@ -91,7 +91,7 @@ Friend Module ModuleTrace
         ' InnerText is escaped on output, so markup in Text such as "<BR>" is stored as
         ' "&lt;BR&gt;".
         xmlElement.InnerText = Text
-        Dim strTrace As String = CType(TraceFileName(), String)
+        Dim strTrace As String = TraceFileName()
         Dim strPath As String
         Dim strFile As IO.StreamWriter
         Dim AnException As Exception
