@@ -1581,8 +1581,6 @@ Public Class FormCollect
             '*************************************************
             '* Preselect Kartierbogen with highest Nr
             '*************************************************
-            Dim intNewKartierbogenNr As Integer = intKartierbogenNr
-
             ' Setting the preselect to the new Nr makes FillKartierboegen select the sheet just
             ' stored.
             intKartierbogenNrPreselect = intKartierbogenNr

@@ -163,7 +163,7 @@ Friend Module ModuleTrace
     Public Sub TraceMemory(ByVal Caller As String)
         If enumLevel >= TraceLevel.LevelInformation Then
             Dim intPts, intPss, intPs As UInt32
-            Dim intI As Integer = GetSystemMemoryDivision(intPts, intPss, intPs)
+            GetSystemMemoryDivision(intPts, intPss, intPs)
             Dim ms As New MEMORYSTATUS
             GlobalMemoryStatus(ms)
             WriteTrace(Caller, "Memory Information:<BR>" & _
