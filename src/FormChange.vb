@@ -171,9 +171,9 @@ Public Class FormChange
         ' Reads the ID from the grid cell in the ID column's position. With the designer's column
         ' order that is index 8. Callers run only from buttons that CheckSelections enables when
         ' CurrentRowIndex >= 0.
-        Dim iIndex As Integer = CInt(Me.DataGrid(Me.DataGrid.CurrentRowIndex, Me.DataGridTableStyle.GridColumnStyles.IndexOf(Me.DataGridTextBoxColumnID)))
+        Dim iID As Integer = CInt(Me.DataGrid(Me.DataGrid.CurrentRowIndex, Me.DataGridTableStyle.GridColumnStyles.IndexOf(Me.DataGridTextBoxColumnID)))
         ' Find needs the primary key that Init sets after Fill.
-        GetSelectedRow = Me.objDataTable.Rows.Find(iIndex)
+        GetSelectedRow = Me.objDataTable.Rows.Find(iID)
     End Function
 
     Private Sub Init(ByVal Parameter As Xml.XmlDocument)

@@ -1445,7 +1445,7 @@ Public Class FormCollect
     '****************************************************
     Private Function SaveKartierbogen() As Boolean
 
-        Dim frmParent As XmlDocument = New XmlDocument
+        Dim xmlParent As XmlDocument = New XmlDocument
         Dim xmlChild As XmlElement
         Dim xmlAttribut As XmlAttribute
 
@@ -1460,11 +1460,11 @@ Public Class FormCollect
         '****************************
         '* Insert or update Daten   *
         '****************************
-        Dim xmlRoot As XmlElement = frmParent.CreateElement("Kartierbogen")
-        frmParent.AppendChild(xmlRoot)
+        Dim xmlRoot As XmlElement = xmlParent.CreateElement("Kartierbogen")
+        xmlParent.AppendChild(xmlRoot)
 
         ' Data of current record
-        xmlChild = frmParent.CreateElement("Daten")
+        xmlChild = xmlParent.CreateElement("Daten")
         xmlChild.SetAttribute("Bemerkung", strBemerkung)
         xmlChild.SetAttribute("Datum", strDatum)
         xmlChild.SetAttribute("Fundort", strFundort)
@@ -1566,7 +1566,7 @@ Public Class FormCollect
         Try
 
             ' Example: sheet ID 12 is backed up as Kartierbogen_12.xml under PathBackup.
-            SaveXML(frmParent, PathBackup & "Kartierbogen_" & CStr(intKartierbogenID) + ".xml")
+            SaveXML(xmlParent, PathBackup & "Kartierbogen_" & CStr(intKartierbogenID) + ".xml")
 
         Catch e As Exception
 
@@ -1592,7 +1592,7 @@ Public Class FormCollect
         End If
 
         xmlAttribut = Nothing
-        frmParent = Nothing
+        xmlParent = Nothing
         xmlRoot = Nothing
         xmlChild = Nothing
 
@@ -1827,7 +1827,7 @@ Public Class FormCollect
     '********************************************
     '* Menu event to handle comment             *
     '********************************************
-    Private Sub mnuExtrasBermerkung_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExtrasComment.Click
+    Private Sub mnuExtrasComment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExtrasComment.Click
 
         Comment()
 

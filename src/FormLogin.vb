@@ -24,24 +24,24 @@ Partial Public Class FormLogin
     Dim booOK As Boolean = False
     Dim strLogin As String = txtName.Text.ToUpper
     Dim strPassword As String = txtPasswort.Text
-    Dim xnenUser As XmlElement
+    Dim xneUser As XmlElement
 
-    xnenUser = xmlAccount.FirstChild.FirstChild
-    While xnenUser IsNot Nothing
-      If xnenUser.GetAttribute("Login").ToUpper.Equals(strLogin) Then
+    xneUser = xmlAccount.FirstChild.FirstChild
+    While xneUser IsNot Nothing
+      If xneUser.GetAttribute("Login").ToUpper.Equals(strLogin) Then
         Exit While
       End If
-      xnenUser = xnenUser.NextSibling
+      xneUser = xneUser.NextSibling
     End While
-    If xnenUser IsNot Nothing Then
-      booOK = xnenUser.GetAttribute("Passwort").Equals(strPassword)
+    If xneUser IsNot Nothing Then
+      booOK = xneUser.GetAttribute("Passwort").Equals(strPassword)
     End If
 
     If booOK Then
-      UserLogin = xnenUser.GetAttribute("Login")
-      UserName = xnenUser.GetAttribute("VollerName")
-      UserNr = CInt(xnenUser.GetAttribute("ID"))
-      UserPasswort = xnenUser.GetAttribute("Passwort")
+      UserLogin = xneUser.GetAttribute("Login")
+      UserName = xneUser.GetAttribute("VollerName")
+      UserNr = CInt(xneUser.GetAttribute("ID"))
+      UserPasswort = xneUser.GetAttribute("Passwort")
 
       booClosing = True
       Me.DialogResult = DialogResult.OK
@@ -163,7 +163,7 @@ Partial Public Class FormLogin
     If Not booClosing Then e.Cancel = True
   End Sub
 
-  Private Sub MenuItemLogonUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemExtrasUpdate.Click
+  Private Sub MenuItemExtrasUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemExtrasUpdate.Click
     If PathWebservice.Length = 0 Then
       MsgBox("Es ist keine Webservice URL spezifiziert. Bitte ergänzen Sie die Information bevor Sie die Anwendung verwenden.")
     Else
@@ -173,7 +173,7 @@ Partial Public Class FormLogin
     End If
   End Sub
 
-  Private Sub mnuExtrasAdmin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemExtrasAdmin.Click
+  Private Sub MenuItemExtrasAdmin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemExtrasAdmin.Click
     Dim f As FormLoginAdmin
     Dim a As FormAdmin
 

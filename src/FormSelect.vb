@@ -25,8 +25,8 @@ Public Class FormSelect
     Private Sub Init(ByVal ListItems As XmlDocument)
         Dim iColumn As Integer
         Dim xmlColumns, xmlElement As XmlElement
-        Dim xmlColumn As ColumnHeader
-        Dim xmlItem As ListViewItem
+        Dim objColumn As ColumnHeader
+        Dim objItem As ListViewItem
 
         Me.Text = "Dakapo! Mobil"
 
@@ -40,15 +40,15 @@ Public Class FormSelect
             xmlColumns = CType(.GetElementsByTagName("Header")(0), XmlElement)
             xmlElement = CType(xmlColumns.FirstChild, XmlElement)
             Do While Not xmlElement Is Nothing
-                xmlColumn = New ColumnHeader
-                xmlColumn.Text = xmlElement.GetAttribute("Text")
+                objColumn = New ColumnHeader
+                objColumn.Text = xmlElement.GetAttribute("Text")
 
                 If xmlElement.HasAttribute("Width") Then
                     ' Without a Width attribute the column keeps its default width.
-                    xmlColumn.Width = Int32.Parse(xmlElement.GetAttribute("Width"))
+                    objColumn.Width = Int32.Parse(xmlElement.GetAttribute("Width"))
                 End If
 
-                Me.ListView.Columns.Add(xmlColumn)
+                Me.ListView.Columns.Add(objColumn)
                 xmlElement = CType(xmlElement.NextSibling, XmlElement)
             Loop
 
@@ -56,20 +56,20 @@ Public Class FormSelect
             xmlColumns = CType(.GetElementsByTagName("Items")(0), XmlElement)
             xmlElement = CType(xmlColumns.FirstChild, XmlElement)
             Do While Not xmlElement Is Nothing
-                xmlItem = New ListViewItem
-                xmlItem.Text = xmlElement.GetAttribute("Column_0")
+                objItem = New ListViewItem
+                objItem.Text = xmlElement.GetAttribute("Column_0")
 
-                xmlItem = Me.ListView.Items.Add(xmlItem)
+                objItem = Me.ListView.Items.Add(objItem)
                 ' The list row index is written back into the caller's document. This is how
                 ' btnSelect_Click finds the element for the chosen row.
-                xmlElement.SetAttribute("ItemIndex", xmlItem.Index.ToString)
+                xmlElement.SetAttribute("ItemIndex", objItem.Index.ToString)
 
                 ' Columns are read in order from Column_1 and stop at the first missing
                 ' number. With Column_3 but no Column_2, Column_3 is never shown.
                 iColumn = 1
                 Do
                     If xmlElement.HasAttribute("Column_" & iColumn) = True Then
-                        xmlItem.SubItems.Add(xmlElement.GetAttribute("Column_" & iColumn))
+                        objItem.SubItems.Add(xmlElement.GetAttribute("Column_" & iColumn))
                         iColumn += 1
                     Else
                         Exit Do
@@ -78,7 +78,7 @@ Public Class FormSelect
                 xmlElement = CType(xmlElement.NextSibling, XmlElement)
             Loop
 
-            xmlItem = Nothing
+            objItem = Nothing
             xmlColumns = Nothing
             xmlElement = Nothing
         End With
